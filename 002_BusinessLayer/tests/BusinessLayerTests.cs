@@ -2,27 +2,15 @@ using System;
 using System.IO;
 using BusinessLayer;
 using Xunit;
-using Word = Microsoft.Office.Interop.Word;
-using Excel = Microsoft.Office.Interop.Excel;
-using Outlook = Microsoft.Office.Interop.Outlook;
 
 public class BusinessLayerTests
 {
-    static readonly string Root = Path.Combine(Path.GetTempPath(), "otp-tests") + "\\";
-    readonly int acme, audit, consulting, review;
+    const int acme = Fixtures.Acme, audit = Fixtures.Audit, consulting = Fixtures.Consulting, review = Fixtures.Review;
+    static readonly string Root = Fixtures.Root;
 
     public BusinessLayerTests()
     {
-        Db.Reset(Root, 3, true);
-        acme = (int)Db.Exec("INSERT INTO tblContacts (fldCompanyName, fldBillingTierID, fldBillingMultiplier) VALUES ('Acme  ', 1, 1.5) RETURNING fldContactID");
-        Db.Exec("INSERT INTO tblContacts (fldCompanyName, fldBillingMultiplier) VALUES ('Beta', 0)");
-        audit = (int)Db.Exec("INSERT INTO tblProjects (fldContactID, fldProjectYear, fldLongDesc) VALUES (@p0, 2020, 'Audit') RETURNING fldProjectID", acme);
-        Db.Exec("INSERT INTO tblProjects (fldContactID, fldProjectYear, fldLongDesc) VALUES (@p0, 2021, 'Tax')", acme);
-        consulting = (int)Db.Exec("INSERT INTO tblWorkCodes (fldWorkCodeNumeric, fldWorkCodeDesc, fldWorkCodeRate) VALUES ('100', 'Consulting', 80) RETURNING fldWorkCodeID");
-        review = (int)Db.Exec("INSERT INTO tblWorkCodes (fldWorkCodeNumeric, fldWorkCodeDesc) VALUES (NULL, 'Review') RETURNING fldWorkCodeID");
-        Db.Exec("INSERT INTO tblFileTypes (fldFileTypeDescription) VALUES ('Letters')");
-        Db.Exec("INSERT INTO tblEmployees (fldFirstName, fldLastName, fldLogin, fldMessengerLoggedIn) VALUES ('Ann', 'Lee', @p0, true), ('Bob', 'Ray', 'bray', false)",
-            Environment.UserName);
+        Fixtures.Seed();
     }
 
     static T First<T>(System.Collections.CollectionBase list)
@@ -69,7 +57,7 @@ public class BusinessLayerTests
     [Fact]
     public void BillingRateTakesProjectThenTierThenWorkCodeRateTimesMultiplier()
     {
-        Client acmeClient = new Client { clientID = acme }, beta = new Client { clientID = acme + 1 };
+        Client acmeClient = new Client { clientID = acme }, beta = new Client { clientID = Fixtures.Beta };
         Project project = new Project { projectID = audit };
         WorkCode code = new WorkCode { workCodeID = consulting };
         BillingRate rate = new BillingRate();
@@ -77,9 +65,9 @@ public class BusinessLayerTests
         Assert.Equal(0f, rate.getBillingRate(acmeClient, project, new WorkCode { workCodeID = review }));
         Assert.Equal(120f, rate.getBillingRate(acmeClient, project, code));
         Assert.Equal(80f, rate.getBillingRate(beta, code));  // a multiplier of 0 counts as 1
-        Db.Exec("INSERT INTO tblBillingTierRates VALUES (1, @p0, 100)", consulting);
+        Fixtures.Exec("INSERT INTO tblBillingTierRates VALUES (1, @p0, 100)", consulting);
         Assert.Equal(150f, rate.getBillingRate(acmeClient, project, code));
-        Db.Exec("INSERT INTO tblProjectRates VALUES (@p0, @p1, 200)", audit, consulting);
+        Fixtures.Exec("INSERT INTO tblProjectRates VALUES (@p0, @p1, 200)", audit, consulting);
         Assert.Equal(300f, rate.getBillingRate(acmeClient, project, code));
         Assert.Equal(150f, rate.getBillingRate(acmeClient, code));
     }
@@ -87,8 +75,8 @@ public class BusinessLayerTests
     [Fact]
     public void TimeCardStoresOneRowWithAndWithoutProject()
     {
-        int withProject = (int)Db.Exec("INSERT INTO tblInvoiceCodes (fldContactID, fldProjectID, fldWorkCodeID) VALUES (@p0, @p1, @p2) RETURNING fldInvoiceCodeID", acme, audit, consulting);
-        int withoutProject = (int)Db.Exec("INSERT INTO tblInvoiceCodes (fldContactID, fldWorkCodeID) VALUES (@p0, @p1) RETURNING fldInvoiceCodeID", acme, consulting);
+        int withProject = (int)Fixtures.Exec("INSERT INTO tblInvoiceCodes (fldContactID, fldProjectID, fldWorkCodeID) VALUES (@p0, @p1, @p2) RETURNING fldInvoiceCodeID", acme, audit, consulting);
+        int withoutProject = (int)Fixtures.Exec("INSERT INTO tblInvoiceCodes (fldContactID, fldWorkCodeID) VALUES (@p0, @p1) RETURNING fldInvoiceCodeID", acme, consulting);
         TimeCard card = new TimeCard();
         Client client = new Client { clientID = acme };
         WorkCode code = new WorkCode { workCodeID = consulting };
@@ -104,7 +92,7 @@ public class BusinessLayerTests
 
     static string TimeCardRow(string note)
     {
-        return (string)Db.Exec("SELECT concat_ws('|', fldNote, fldTotalTime, fldRate, fldBillableTime, fldInvoiceCodeID, coalesce(fldProjectID::text, ''), " +
+        return (string)Fixtures.Exec("SELECT concat_ws('|', fldNote, fldTotalTime, fldRate, fldBillableTime, fldInvoiceCodeID, coalesce(fldProjectID::text, ''), " +
             "fldPayPeriodEnd, (SELECT fldFirstName FROM tblEmployees e WHERE e.fldEmployeeID = t.fldEmployeeID)) FROM tblTimeCards t WHERE fldNote = @p0", note);
     }
 
@@ -117,10 +105,10 @@ public class BusinessLayerTests
     [InlineData(4, null, "2026-12-20", "2026-12-31")]          // monthly, second half
     public void TimeCardPayPeriodEndFollowsTheSettingsRow(int payPeriod, string payrollEnd, string date, string expected)
     {
-        Db.Exec("UPDATE tblPayPeriodInfo SET fldPayPeriodID = @p0, fldPayrollEndDate = @p1::date", payPeriod, payrollEnd);
+        Fixtures.Exec("UPDATE tblPayPeriodInfo SET fldPayPeriodID = @p0, fldPayrollEndDate = @p1::date", payPeriod, payrollEnd);
         DateTime day = DateTime.Parse(date);
         new TimeCard().Create(new Client { clientID = acme }, new WorkCode { workCodeID = consulting }, "x", day.AddHours(8), day.AddHours(9), day, true);
-        Assert.Equal(expected, Db.Exec("SELECT fldPayPeriodEnd::text FROM tblTimeCards"));
+        Assert.Equal(expected, Fixtures.Exec("SELECT fldPayPeriodEnd::text FROM tblTimeCards"));
     }
 
     [Theory]
@@ -129,7 +117,7 @@ public class BusinessLayerTests
     [InlineData("outlook", "Hello 26.14.12.9.05.msg", "Outlook Item", ".msg")]
     public void DocManagerFilesTheActiveItemUnderTheManagedFolder(string host, string name, string type, string extension)
     {
-        IDocument doc = First<IDocument>(new DocManager(Host(host, "Contents")));
+        IDocument doc = First<IDocument>(new DocManager(Fixtures.Host(host, "Contents")));
         Assert.Equal(name, doc.fileName);
         doc.setDocument();
         doc.setClient = new Client { clientID = acme, clientName = "Acme" };
@@ -143,7 +131,7 @@ public class BusinessLayerTests
         Assert.True(doc.SaveToOTP());
         Assert.Contains("Contents", File.ReadAllText(expected.Replace('\\', '/')));
         Assert.Equal(string.Join("|", acme, audit, type, name, extension, expected.Substring(0, expected.LastIndexOf('\\')), 2020, "filed"),
-            Db.Exec("SELECT concat_ws('|', fldContactID, fldProjectID, fldDocumentType, fldFileName, fldExtension, fldPath, fldYear, fldNote) FROM tblDocuments"));
+            Fixtures.Exec("SELECT concat_ws('|', fldContactID, fldProjectID, fldDocumentType, fldFileName, fldExtension, fldPath, fldYear, fldNote) FROM tblDocuments"));
     }
 
     [Theory]
@@ -152,30 +140,13 @@ public class BusinessLayerTests
     [InlineData(3, false, @"Acme\2020\Audit\")]
     public void SavePathFollowsTheFolderSettings(int selection, bool useSubFolders, string folders)
     {
-        Db.Reset(Root, selection, useSubFolders);
-        IDocument doc = First<IDocument>(new DocManager(Host("excel", "x")));
+        Fixtures.Seed(selection, useSubFolders);
+        IDocument doc = First<IDocument>(new DocManager(Fixtures.Host("excel", "x")));
         doc.setDocument();
         doc.setClient = new Client { clientName = "Acme" };
         doc.setYear = new Year { YearValue = 2020 };
         doc.setProject = new Project { projectName = "Audit" };
         doc.setSubFolder = new SubFolder { subFolderName = "Letters" };
         Assert.Equal(Root + folders + "Budget.xlsx", doc.filePath);
-    }
-
-    /// <summary>The stand-in Office application with one active item holding the given content.</summary>
-    public static object Host(string host, string content)
-    {
-        switch (host)
-        {
-            case "word":
-                Environment.SetEnvironmentVariable("OTP_WORD_VERSION", "14.0");
-                return new Word.Application { ActiveDocument = new Word.Document { Name = "Letter.doc", Content = content } };
-            case "excel":
-                return new Excel.Application { ActiveWorkbook = new Excel.Workbook { Name = "Budget.xlsx", Content = content } };
-            default:
-                Outlook.Application outlook = new Outlook.Application();
-                outlook.ActiveExplorer().Selection.Add(new Outlook.MailItem { Subject = "Hello", ReceivedTime = new DateTime(2026, 12, 14, 9, 5, 0), Body = content });
-                return outlook;
-        }
     }
 }
