@@ -44,8 +44,6 @@ namespace Microsoft.Office.Core
     public class CommandBarControl
     {
         public string Caption { get; set; }
-        public string Tag { get; set; }
-        public bool Visible { get; set; }
     }
 
     public class CommandBarButton : CommandBarControl
