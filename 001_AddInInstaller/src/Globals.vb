@@ -99,8 +99,11 @@ InstallFailed:
 
         Try
             ' /passive shows only a progress bar, with no prompts. The quotes keep paths that
-            ' contain spaces intact.
-            Shell("msiexec /passive /i " & Chr(34) & file.FullName & Chr(34), AppWinStyle.NormalFocus, True)
+            ' contain spaces intact. A package that fails or is cancelled ends with an exit code
+            ' other than 0 (or 3010, installed but a restart is needed), which fails the step.
+            Dim installer As Diagnostics.Process = Diagnostics.Process.Start("msiexec", "/passive /i " & Chr(34) & file.FullName & Chr(34))
+            installer.WaitForExit()
+            If installer.ExitCode <> 0 And installer.ExitCode <> 3010 Then Throw New Exception("msiexec ended with exit code " & installer.ExitCode)
             WriteToLogFile(file.Name & " installed successfully.")
             Return True
         Catch ex As Exception
@@ -116,6 +119,7 @@ InstallFailed:
             ' InstallAddin treats 0 as "no supported Office".
             Dim objWord As Object = CreateObject("Word.Application")
             Dim version As Double = CDbl(objWord.Version)
+            objWord.Quit()
 
             ' Word reports its version as a string such as "14.0". Anything from 11 up to 15 is
             ' mapped onto 11, 12 or 14. Any other version skips every branch and returns 0, the

@@ -111,10 +111,9 @@ namespace BusinessLayer
                     ExcelApp.ActiveWorkbook.SaveAs(WordOTPPath, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook, oMissing, oMissing, oMissing, oMissing, Microsoft.Office.Interop.Excel.XlSaveAsAccessMode.xlNoChange, oMissing, oMissing, oMissing, oMissing, culture);
                 }
 
-                // The record stores .xls as the extension although the workbook is saved in the
-                // Open XML format.
+                // The record stores .xlsx, the extension of the Open XML format it is saved in.
                 df.dbCreateDocumentRecord(client.clientID, FileName + "#" + getFileSavePath() + "#", DocNote, project.projectID, "Microsoft Excel Worksheet",
-                System.DateTime.Today, System.DateTime.Today, subfolder.subFolderID, FileName, ".xls", getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\')).ToString(), year.YearValue);
+                System.DateTime.Today, System.DateTime.Today, subfolder.subFolderID, FileName, ".xlsx", getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\')).ToString(), year.YearValue);
 
 
             }

@@ -133,9 +133,9 @@ namespace BusinessLayer
 
                     case 2:     //biweekly
                         // Weeks an odd number apart from the reference end date belong to the next
-                        // period, so one week is added. Week numbers restart each January, so this
-                        // parity can change at year end.
-                        if (Math.Abs(WeekOfYear(MyWeeklyEnding) - WeekOfYear(DateTime.Parse(dr["fldpayrollenddate"].ToString()))) % 2 == 1)
+                        // period, so one week is added. Weeks are counted in days, so the count
+                        // carries on across year ends.
+                        if (Math.Abs((MyWeeklyEnding - DateTime.Parse(dr["fldpayrollenddate"].ToString())).Days) / 7 % 2 == 1)
                         {
                             return MyWeeklyEnding.AddDays(7);
                         }
@@ -145,16 +145,16 @@ namespace BusinessLayer
                         }
 
                     case 3:     //semimonthly
-                        // Month difference only, not years; a reference date in another year still
-                        // gives a month offset within 12.
-                        MyMonthDiff = TimeCardDate.Month - DateTime.Parse(dr["fldpayrollenddate"].ToString()).Month;
+                        // Months from the reference date, years included.
+                        MyMonthDiff = (TimeCardDate.Year - DateTime.Parse(dr["fldpayrollenddate"].ToString()).Year) * 12 + TimeCardDate.Month - DateTime.Parse(dr["fldpayrollenddate"].ToString()).Month;
                         if (DateTime.Parse(dr["fldPayRollEndDate"].ToString()).Day >= TimeCardDate.Day)
                         {
                             return DateTime.Parse(dr["fldPayRollEndDate"].ToString()).AddMonths(MyMonthDiff);
                         }
                         else
                         {
-                            return DateTime.Parse(dr["fldPayRollEndDate"].ToString());
+                            // Later days make up the second half, which ends on the month's last day.
+                            return TimeCardDate.AddDays(DateTime.DaysInMonth(TimeCardDate.Year, TimeCardDate.Month) - TimeCardDate.Day);
                         }
 
                     case 4:    //monthly                  
@@ -209,6 +209,8 @@ namespace BusinessLayer
         {
             float TimeCardTotal;
             TimeSpan diffTime = EndTime.Subtract(StartTime);
+            // An end before the start, as in an overnight shift, ends on the next day.
+            if (diffTime < TimeSpan.Zero) diffTime = diffTime.Add(TimeSpan.FromDays(1));
 
             StringBuilder MyTimeCardTotal = new StringBuilder();
 

@@ -78,10 +78,7 @@ namespace BusinessLayer
 
         }
 
-        /// <summary>
-        /// Takes a Client, so a WorkCode passed in cannot be matched by reference.
-        /// </summary>
-        public void Remove(Client item)
+        public void Remove(WorkCode item)
         {
             List.Remove(item);
         }

@@ -85,9 +85,11 @@ public class BusinessLayerTests
         Assert.Equal("Ann Lee", card.getEmpName());
         card.Create(client, new Project { projectID = audit }, code, "Field work", monday.AddHours(9), monday.AddHours(11.5), monday, true);
         card.Create(client, code, "Call", monday.AddHours(13), monday.AddHours(13.25), monday, false);
+        card.Create(client, code, "Night", monday.AddHours(22), monday.AddHours(2), monday, true);  // overnight
 
         Assert.Equal("Field work|2.3|120|2.3|" + withProject + "|" + audit + "|2026-12-18|Ann", TimeCardRow("Field work"));
         Assert.Equal("Call|0.15|120|0|" + withoutProject + "||2026-12-18|Ann", TimeCardRow("Call"));
+        Assert.Equal("Night|4|120|4|" + withoutProject + "||2026-12-18|Ann", TimeCardRow("Night"));
     }
 
     static string TimeCardRow(string note)
@@ -100,7 +102,10 @@ public class BusinessLayerTests
     [InlineData(1, null, "2026-12-19", "2026-12-25")]          // weekly, past the ending weekday
     [InlineData(2, "2026-12-11", "2026-12-14", "2026-12-25")]  // biweekly, odd weeks from the reference
     [InlineData(2, "2026-12-11", "2026-12-07", "2026-12-11")]  // biweekly, even weeks
+    [InlineData(2, "2028-12-29", "2029-01-05", "2029-01-12")]  // biweekly, one week on into the next year
     [InlineData(3, "2026-11-15", "2026-12-10", "2026-12-15")]  // semimonthly
+    [InlineData(3, "2025-11-15", "2026-12-10", "2026-12-15")]  // semimonthly, reference in an earlier year
+    [InlineData(3, "2026-11-15", "2026-12-20", "2026-12-31")]  // semimonthly, second half
     [InlineData(4, null, "2026-12-10", "2026-12-15")]          // monthly, first half
     [InlineData(4, null, "2026-12-20", "2026-12-31")]          // monthly, second half
     public void TimeCardPayPeriodEndFollowsTheSettingsRow(int payPeriod, string payrollEnd, string date, string expected)
@@ -113,7 +118,7 @@ public class BusinessLayerTests
 
     [Theory]
     [InlineData("word", "Letter.doc", "Microsoft Word Document", ".doc")]
-    [InlineData("excel", "Budget.xlsx", "Microsoft Excel Worksheet", ".xls")]
+    [InlineData("excel", "Budget.xlsx", "Microsoft Excel Worksheet", ".xlsx")]
     [InlineData("outlook", "Hello 26.14.12.9.05.msg", "Outlook Item", ".msg")]
     public void DocManagerFilesTheActiveItemUnderTheManagedFolder(string host, string name, string type, string extension)
     {

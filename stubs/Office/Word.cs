@@ -23,6 +23,11 @@ namespace Microsoft.Office.Interop.Word
         public string Version { get; private set; }
         public Document ActiveDocument { get; set; }
         public Microsoft.Office.Core.CommandBars CommandBars { get; } = new Microsoft.Office.Core.CommandBars();
+
+        /// <summary>Closes Word; the stand-in runs in the caller's process, so there is nothing to end.</summary>
+        public void Quit()
+        {
+        }
     }
 
     public class Document
