@@ -5,11 +5,11 @@ Module Globals
     Public Function InstallAddin(ByVal ver As Integer) As Boolean
         ' CurDir is the process working directory, not the executable's folder, so the Files
         ' folder must sit under the directory setup was started from.
-        Dim oFile2003PIA As FileInfo = New FileInfo(CurDir() & "\Files\FileFormatConverters.exe")
-        Dim oFile2007PIA As FileInfo = New FileInfo(CurDir() & "\Files\FileFormatConverters2010.exe")
-        Dim oFile2003CNV As FileInfo = New FileInfo(CurDir() & "\Files\O2003PIA.MSI")
-        Dim oFile2007CNV As FileInfo = New FileInfo(CurDir() & "\Files\o2007pia.msi")
-        Dim oFile2010CNV As FileInfo = New FileInfo(CurDir() & "\Files\o2010pia.msi")
+        Dim oFileConverters As FileInfo = New FileInfo(CurDir() & "\Files\FileFormatConverters.exe")
+        Dim oFileConverters2010 As FileInfo = New FileInfo(CurDir() & "\Files\FileFormatConverters2010.exe")
+        Dim oFile2003PIA As FileInfo = New FileInfo(CurDir() & "\Files\O2003PIA.MSI")
+        Dim oFile2007PIA As FileInfo = New FileInfo(CurDir() & "\Files\o2007pia.msi")
+        Dim oFile2010PIA As FileInfo = New FileInfo(CurDir() & "\Files\o2010pia.msi")
         Dim oFileAddIn As FileInfo = New FileInfo(CurDir() & "\Files\OTPAddInSetup.msi")
         Dim oFileRegistryLockKey As FileInfo = New FileInfo(CurDir() & "\Files\lockbackRegKey.msi")
         Dim oFileExtens As FileInfo = New FileInfo(CurDir() & "\Files\extensibilityMSM.msi")
@@ -29,22 +29,22 @@ Module Globals
 
         Select Case ver
             Case Is = 11 'Microsoft Office 2003
-                WriteToLogFile("Installing " & oFile2003PIA.FullName)
-                If Not OpenFile(oFile2003PIA) Then GoTo InstallFailed
-                WriteToLogFile("Installing " & oFile2003CNV.Name)
-                If Not msiexec(oFile2003CNV) Then GoTo InstallFailed
+                WriteToLogFile("Installing " & oFileConverters.FullName)
+                If Not OpenFile(oFileConverters) Then GoTo InstallFailed
+                WriteToLogFile("Installing " & oFile2003PIA.Name)
+                If Not msiexec(oFile2003PIA) Then GoTo InstallFailed
 
             Case Is = 12 'Microsoft Office 2007
-                WriteToLogFile("Installing " & oFile2003PIA.FullName)
-                If Not OpenFile(oFile2003PIA) Then GoTo InstallFailed
-                WriteToLogFile("Installing " & oFile2007CNV.Name)
-                If Not msiexec(oFile2007CNV) Then GoTo InstallFailed
+                WriteToLogFile("Installing " & oFileConverters.FullName)
+                If Not OpenFile(oFileConverters) Then GoTo InstallFailed
+                WriteToLogFile("Installing " & oFile2007PIA.Name)
+                If Not msiexec(oFile2007PIA) Then GoTo InstallFailed
 
             Case Is = 13, Is = 14 'Microsoft Office 2010
-                WriteToLogFile("Installing " & oFile2007PIA.FullName)
-                If Not OpenFile(oFile2007PIA) Then GoTo InstallFailed
-                WriteToLogFile("Installing " & oFile2010CNV.Name)
-                If Not msiexec(oFile2010CNV) Then GoTo InstallFailed
+                WriteToLogFile("Installing " & oFileConverters2010.FullName)
+                If Not OpenFile(oFileConverters2010) Then GoTo InstallFailed
+                WriteToLogFile("Installing " & oFile2010PIA.Name)
+                If Not msiexec(oFile2010PIA) Then GoTo InstallFailed
 
             Case Else
                 Dim msg As String = "Setup was unable to detect a valid version of Office 2003, 2007, or 2010 on your system." & _
