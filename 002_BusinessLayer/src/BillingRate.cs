@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace BusinessLayer
 {
     /// <summary>
-    /// Summary description for comBillingRate.
+    /// Summary description for BillingRate.
     /// </summary>
     public class BillingRate
     {

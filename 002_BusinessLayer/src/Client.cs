@@ -1,7 +1,7 @@
 namespace BusinessLayer
 {
     /// <summary>
-    /// Summary description for comClientID.
+    /// Summary description for Client.
     /// </summary>
     public class Client
     {

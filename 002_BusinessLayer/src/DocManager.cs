@@ -40,12 +40,11 @@ namespace BusinessLayer
 							is Microsoft.Office.Interop.Outlook.MailItem)
 						{
 							Microsoft.Office.Interop.Outlook.MailItem emailitem = (item as Microsoft.Office.Interop.Outlook.MailItem);
-							Microsoft.Office.Interop.Outlook.MailItem m = emailitem;
 							//GATHERS THE SUBJECT LINE, APPENDS THE SPACE, THEN THE DATE RECEIVED APPEAR INTO THE DOC TITLE
 							string titlestring = emailitem.Subject+ " " + emailitem.ReceivedTime.ToString("yy.d.M.H.mm") + ".msg";
 						
 							//THE EMAIL AND TITLE ARE ADDED TO THE COLLECTION
-							this.AddOutlookDoc(m,titlestring);
+							this.AddOutlookDoc(emailitem,titlestring);
 			}}}
 				/////Creates a messagebox if failing
 				catch
@@ -129,9 +128,9 @@ namespace BusinessLayer
 		public void RemoveAll()
 		{
 			//LOOPS THROUGH THE DOCUMENT MANAGER UNTIL THERE'S 0 ITEMS INSIDE
-			for (int qq=List.Count - 1;qq >= 0;qq--)
+			for (int i=List.Count - 1;i >= 0;i--)
 			{
-				List.RemoveAt(qq);
+				List.RemoveAt(i);
 			}
 		}
 	}

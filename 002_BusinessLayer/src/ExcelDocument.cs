@@ -93,7 +93,7 @@ namespace BusinessLayer
             try
             {
 
-                object WordOTPPath = getFileSavePath();
+                object ExcelOTPPath = getFileSavePath();
                 // en-US is passed as the SaveAs local argument so the call does not depend on the
                 // user's culture.
                 CultureInfo culture = new CultureInfo("en-US");
@@ -103,17 +103,17 @@ namespace BusinessLayer
                 // Substring throw and the save fails.
                 if (Directory.Exists(getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\'))))
                 {
-                    ExcelApp.ActiveWorkbook.SaveAs(WordOTPPath, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook, oMissing, oMissing, oMissing, oMissing, Microsoft.Office.Interop.Excel.XlSaveAsAccessMode.xlNoChange, oMissing, oMissing, oMissing, oMissing, culture);
+                    ExcelApp.ActiveWorkbook.SaveAs(ExcelOTPPath, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook, oMissing, oMissing, oMissing, oMissing, Microsoft.Office.Interop.Excel.XlSaveAsAccessMode.xlNoChange, oMissing, oMissing, oMissing, oMissing, culture);
                 }
                 else
                 {
                     Directory.CreateDirectory(getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\')));
-                    ExcelApp.ActiveWorkbook.SaveAs(WordOTPPath, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook, oMissing, oMissing, oMissing, oMissing, Microsoft.Office.Interop.Excel.XlSaveAsAccessMode.xlNoChange, oMissing, oMissing, oMissing, oMissing, culture);
+                    ExcelApp.ActiveWorkbook.SaveAs(ExcelOTPPath, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook, oMissing, oMissing, oMissing, oMissing, Microsoft.Office.Interop.Excel.XlSaveAsAccessMode.xlNoChange, oMissing, oMissing, oMissing, oMissing, culture);
                 }
 
                 // The record stores .xlsx, the extension of the Open XML format it is saved in.
                 df.dbCreateDocumentRecord(client.clientID, FileName + "#" + getFileSavePath() + "#", DocNote, project.projectID, "Microsoft Excel Worksheet",
-                System.DateTime.Today, System.DateTime.Today, subfolder.subFolderID, FileName, ".xlsx", getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\')).ToString(), year.YearValue);
+                System.DateTime.Today, System.DateTime.Today, subfolder.subFolderID, FileName, ".xlsx", getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\')), year.YearValue);
 
 
             }

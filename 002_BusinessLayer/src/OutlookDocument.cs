@@ -119,7 +119,7 @@ namespace BusinessLayer
                 // The record follows a successful SaveAs; name and path are joined with #
                 // separators.
                 df.dbCreateDocumentRecord(client.clientID, FileName + "#" + getFileSavePath() + "#", DocNote, project.projectID, "Outlook Item",
-                        System.DateTime.Today, System.DateTime.Today, subfolder.subFolderID, FileName, ".msg", getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\')).ToString(), year.YearValue);
+                        System.DateTime.Today, System.DateTime.Today, subfolder.subFolderID, FileName, ".msg", getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\')), year.YearValue);
 
             }
             catch

@@ -121,7 +121,7 @@ namespace BusinessLayer
                 // The record is written only after SaveAs succeeds; the path is joined as
                 // name#fullpath# and the extension is stored as .doc whatever format Word used.
                 df.dbCreateDocumentRecord(client.clientID, FileName + "#" + getFileSavePath() + "#", DocNote, project.projectID, "Microsoft Word Document",
-                        System.DateTime.Today, System.DateTime.Today, subfolder.subFolderID, FileName, ".doc", getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\')).ToString(), year.YearValue);
+                        System.DateTime.Today, System.DateTime.Today, subfolder.subFolderID, FileName, ".doc", getFileSavePath().Substring(0, getFileSavePath().LastIndexOf('\\')), year.YearValue);
             }
             catch
             {
